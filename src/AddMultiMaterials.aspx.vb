@@ -103,7 +103,7 @@ Partial Class Inventory_AddMultiMaterials
         End If
 
         If IsNumeric(Request.QueryString("TranferDocumentTypeID")) Then
-            RequestDocumentTypeID = CInt(Request.QueryString("TranferDocumentTypeID"))
+            TranferDocumentTypeID = CInt(Request.QueryString("TranferDocumentTypeID"))
         End If
 
         If IsNumeric(Request.QueryString("DocumentShopID")) Then
