@@ -44,13 +44,12 @@ fastcgi-mono-server4 /applications=/:"$root/src" /socket=tcp:127.0.0.1:9000 > "$
 fastcgi=$!
 nginx -c "$run/nginx.conf" -g 'daemon off;' &
 web=$!
-stop() { kill "$web" "$fastcgi" 2>/dev/null || true; wait 2>/dev/null || true; }
+stop() { kill "$web" "$fastcgi" 2>/dev/null || true; wait 2>/dev/null || true; service mariadb stop; }
 trap stop EXIT
 for _ in $(seq 30); do (echo > /dev/tcp/127.0.0.1/8080) 2>/dev/null && break; sleep 1; done
 
 if [ "${1:-}" = test ]; then
     dotnet test tests/Tests.vbproj -nologo
-    service mariadb stop
 else
     echo "Serving http://127.0.0.1:8080/AddMultiMaterials.aspx"
     wait
