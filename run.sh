@@ -46,6 +46,7 @@ nginx -c "$run/nginx.conf" -g 'daemon off;' &
 web=$!
 stop() { kill "$web" "$fastcgi" 2>/dev/null || true; wait 2>/dev/null || true; service mariadb stop; }
 trap stop EXIT
+trap exit INT TERM
 for _ in $(seq 30); do (echo > /dev/tcp/127.0.0.1/8080) 2>/dev/null && break; sleep 1; done
 
 if [ "${1:-}" = test ]; then
