@@ -4,6 +4,7 @@ Public Class EditDocumentTests
     Public Sub ChoosingAnotherGroupListsItsDepartmentsAndMaterials()
         Dim page As New PageSession
         page.Open(PageSession.Document(2, 2))
+        Assert.Contains("__doPostBack(\&#39;ddlMaterialGroup\&#39;", page.Html)
         page.PostBack("__EVENTTARGET=ddlMaterialGroup", "ddlMaterialGroup=2")
         Assert.Contains("<option selected=""selected"" value=""3"">Leaf</option>", page.Html)
         Assert.Contains("<option value=""4"">Root</option>", page.Html)
@@ -17,6 +18,7 @@ Public Class EditDocumentTests
     Public Sub ChoosingAnotherDepartmentListsItsMaterials()
         Dim page As New PageSession
         page.Open(PageSession.Document(2, 2))
+        Assert.Contains("__doPostBack(\&#39;ddlMaterialDept\&#39;", page.Html)
         page.PostBack("__EVENTTARGET=ddlMaterialDept", "ddlMaterialDept=2")
         Assert.Contains(">24.0000 Piece</span>", page.Row("M101"))
         Assert.Empty(page.Row("M001"))
