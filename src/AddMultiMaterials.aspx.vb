@@ -193,6 +193,12 @@ Partial Class Inventory_AddMultiMaterials
 
                 End Try
 
+            Else
+
+                condition.Visible = False
+                checkConHQ = False
+                msgResponse.Text = msgCheckHQ
+
             End If
         Else
 
@@ -555,6 +561,7 @@ Partial Class Inventory_AddMultiMaterials
 
     Protected Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Unload
         objCnn.Close()
+        objCnnHQ.Close()
     End Sub
 
 

@@ -16,6 +16,19 @@ Public Class BranchTests
     End Sub
 
     <Fact>
+    Public Sub BranchModeClosesTheHeadOfficeConnection()
+        Dim page As New PageSession
+        PageSession.Execute("inventory_hq", "INSERT INTO document VALUES (50, 1, 1, 2, CURDATE(), 1, 0, 0)")
+        Const HeadOfficeConnections As String = "SELECT COUNT(*) FROM information_schema.PROCESSLIST WHERE DB = 'inventory_hq'"
+        page.Open(BranchDocument)
+        Dim before As Long = CLng(PageSession.Execute("inventory", HeadOfficeConnections))
+        For i As Integer = 1 To 10
+            page.Open(BranchDocument)
+        Next
+        Assert.InRange(CLng(PageSession.Execute("inventory", HeadOfficeConnections)), 0, before)
+    End Sub
+
+    <Fact>
     Public Sub UnreachableHeadOfficeShowsTheMessageAndSendsTheOpenerBack()
         Dim page As New PageSession
         PageSession.Execute("inventory", "UPDATE programproperty SET PropertyValue = 1 WHERE PropertyID = 17; UPDATE shop_data SET IPAddress = 'no-such-host.invalid' WHERE ShopID = 1")
