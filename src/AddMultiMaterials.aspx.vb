@@ -797,13 +797,13 @@ Partial Class Inventory_AddMultiMaterials
         Dim stringGroupMeterial As String = ""
         Dim formData As String = ""
 
-        Dim decripted As Decimal
+        Dim enteredAmount As Decimal
 
         Dim iter As Integer = 0
         Dim row As Integer = 0
 
-        Dim m_temp As Decimal = 0
-        Dim m_orderAmount As Decimal = 0
+        Dim savedAmount As Decimal = 0
+        Dim stockAmount As Decimal = 0
 
         'prefinish
         If Request.QueryString("DocumentTypeID") = CStr(12) Then
@@ -823,7 +823,7 @@ Partial Class Inventory_AddMultiMaterials
             stringGroupMeterial = GroupOfMeterialListForMultiAddMaterials(mGroup, mDept, resultText)
 
             Dim materialList As New List(Of MaterialWithDocDetail_Data)
-            Dim material As New List(Of MaterialWithDocDetail_Data)
+            Dim orderAmountMaterialList As New List(Of MaterialWithDocDetail_Data)
 
             If objInv.MaterialWithDocDetail_ListSelectMaterialDetail(stringGroupMeterial, docData, materialList, resultText) = False Then
 
@@ -833,7 +833,7 @@ Partial Class Inventory_AddMultiMaterials
             End If
 
             If docData.DocumentType = 12 And docData.DocumentTypeProperty.HasOrderAmountDocumentForPrefinish AndAlso _
-                objInv.MaterialWithDocDetail_ListSelectMaterialDetail(stringGroupMeterial, preDoc.OrderAmountForPrefinishDocument, material, resultText) = False Then
+                objInv.MaterialWithDocDetail_ListSelectMaterialDetail(stringGroupMeterial, preDoc.OrderAmountForPrefinishDocument, orderAmountMaterialList, resultText) = False Then
 
                 msgResponse.Text = resultText
                 Exit Sub
@@ -866,20 +866,20 @@ Partial Class Inventory_AddMultiMaterials
             For row = 0 To hdfTotalrecord.Value - 1
 
                 formData = Request.Form("txt_" & row)
-                m_temp = Request.Form("hdf_m_" & row)
+                savedAmount = Request.Form("hdf_m_" & row)
                 materialID = Request.Form("hdf_mid_" & row)
-                m_orderAmount = Request.Form("hdf_st_" & row)
+                stockAmount = Request.Form("hdf_st_" & row)
 
 
                 If IsNumeric(formData) Then
-                    decripted = CDec(formData)
+                    enteredAmount = CDec(formData)
 
-                    If m_temp <> decripted Then
-                        If decripted > m_orderAmount And ShowStockAlert = True Then
+                    If savedAmount <> enteredAmount Then
+                        If enteredAmount > stockAmount And ShowStockAlert = True Then
                             Me.Page.ClientScript.RegisterStartupScript(Me.GetType(), "StockAlert", "alert('! สต๊อกสินค้าไม่เพียงพอต่อการปรับสต๊อก กรุณาตรวจสอบสต๊อกสินค้าอีกครั้ง');", True)
                             Exit Sub
                         End If
-                        objInv.MaterialWithDocDetail_UpdateMaterialWithDocDetailForTransferRequest(materialList(row), decripted)
+                        objInv.MaterialWithDocDetail_UpdateMaterialWithDocDetailForTransferRequest(materialList(row), enteredAmount)
 
                         ReDim Preserve MaterialIndex(MaterialIndex.Length)
                         MaterialIndex(MaterialIndex.Length - 1) = row
@@ -890,24 +890,24 @@ Partial Class Inventory_AddMultiMaterials
 
             Next
 
-            Dim PrefinishOrarderAmountIndex(-1) As Integer
+            Dim PrefinishOrderAmountIndex(-1) As Integer
 
-            If material.Count Then
+            If orderAmountMaterialList.Count Then
 
                 For row = 0 To hdfTotalrecord.Value - 1
 
                     formData = Request.Form("txt_OrderAmount" & row)
-                    m_temp = Request.Form("hdf_m_OrderAmount" & row)
+                    savedAmount = Request.Form("hdf_m_OrderAmount" & row)
                     materialID = Request.Form("hdf_mid_OrderAmount" & row)
 
                     If IsNumeric(formData) Then
-                        decripted = CDec(formData)
-                        If m_temp <> decripted Then
+                        enteredAmount = CDec(formData)
+                        If savedAmount <> enteredAmount Then
 
-                            objInv.MaterialWithDocDetail_UpdateMaterialWithDocDetailForTransferRequest(material(row), decripted)
+                            objInv.MaterialWithDocDetail_UpdateMaterialWithDocDetailForTransferRequest(orderAmountMaterialList(row), enteredAmount)
 
-                            ReDim Preserve PrefinishOrarderAmountIndex(PrefinishOrarderAmountIndex.Length)
-                            PrefinishOrarderAmountIndex(PrefinishOrarderAmountIndex.Length - 1) = row
+                            ReDim Preserve PrefinishOrderAmountIndex(PrefinishOrderAmountIndex.Length)
+                            PrefinishOrderAmountIndex(PrefinishOrderAmountIndex.Length - 1) = row
 
                         End If
                     End If
@@ -918,7 +918,7 @@ Partial Class Inventory_AddMultiMaterials
             End If
 
             If docData.DocumentType = 12 Then
-                objInv.MaterialWithDocDetail_PrefinishWithOrderAmountDocument_UpdateMaterialWithDocDetailToDatabase(materialList, MaterialIndex, material, PrefinishOrarderAmountIndex, preDoc, False, resultText)
+                objInv.MaterialWithDocDetail_PrefinishWithOrderAmountDocument_UpdateMaterialWithDocDetailToDatabase(materialList, MaterialIndex, orderAmountMaterialList, PrefinishOrderAmountIndex, preDoc, False, resultText)
             Else
                 objInv.MaterialWithDocDetail_UpdateMaterialWithDocDetailToDatabase(materialList, MaterialIndex, docData, False, resultText)
             End If
