@@ -143,11 +143,8 @@ Partial Class Inventory_AddMultiMaterials
 
         If headHQOrBranch = 1 Then
 
-            Dim ipConn As New List(Of ClsWebInventory.IPConnection_Data)
-            ipConn = ClsWebInventory.Shops.GetIPConnection(objDB, objCnn, 1, resultText)
-
             Dim pRequestOnlineMode As Integer = 0
-            ipConn = ClsWebInventory.Shops.GetIPConnection(objDB, objCnn, 1, resultText)
+            Dim ipConn As List(Of ClsWebInventory.IPConnection_Data) = ClsWebInventory.Shops.GetIPConnection(objDB, objCnn, 1, resultText)
             pRequestOnlineMode = ClsWebInventory.Documents.CheckRequestOnlineMode(objDB, objCnn, 17)
 
             If pRequestOnlineMode = 1 Then
@@ -175,7 +172,6 @@ Partial Class Inventory_AddMultiMaterials
                         condition.Visible = False
                         checkConHQ = False
                         msgResponse.Text = msgCheckHQ
-                        AddItemAction = ""
                         AddItemAction = "window.parent.opener.document.location.href='" & System.Web.HttpUtility.JavaScriptStringEncode(pageAction & "&DocumentID=" & Request.QueryString("DocumentID") & "&DocumentShopID=" & Request.QueryString("DocumentShopID")) & "';window.close();"
                         Me.Page.ClientScript.RegisterStartupScript(Me.GetType(), "KEY", AddItemAction, True)
 
@@ -421,7 +417,7 @@ Partial Class Inventory_AddMultiMaterials
         If materialList.Count > 0 Then
 
             totalValue = materialList.Count
-            totalPage = CInt(Convert.ToDouble(String.Format("{0:N}", System.Math.Ceiling(totalValue / recordPerpage))))
+            totalPage = CInt(Math.Ceiling(totalValue / recordPerpage))
 
             If displayPage > totalPage Then
                 displayPage = totalPage
@@ -806,7 +802,7 @@ Partial Class Inventory_AddMultiMaterials
         Dim stockAmount As Decimal = 0
 
         'prefinish
-        If Request.QueryString("DocumentTypeID") = CStr(12) Then
+        If Request.QueryString("DocumentTypeID") = "12" Then
             objInv.PrefinishDocument_LoadPrefinishDocument(Request.QueryString("DocumentID"), Request.QueryString("DocumentShopID"), docData.DocumentID, docData.DocumentShopID, preDoc, resultText)
             docData = preDoc.PrefinishDocument
         Else
