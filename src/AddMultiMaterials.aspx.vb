@@ -122,7 +122,7 @@ Partial Class Inventory_AddMultiMaterials
         docData = New Document_Data
 
         Dim pageAction As String = ""
-        pageAction = requestFormID & ".aspx?Action=" & 2 & pms_url
+        pageAction = requestFormID & ".aspx?Action=" & ActionForm.LoadNewDocument & pms_url
 
         btnClosewindow.Attributes("onclick") = "javascript:window.parent.opener.document.location.href='" & System.Web.HttpUtility.JavaScriptStringEncode(pageAction & "&DocumentID=" & Request.QueryString("DocumentID") & "&DocumentShopID=" & Request.QueryString("DocumentShopID")) & "';window.close();"
 
@@ -392,7 +392,7 @@ Partial Class Inventory_AddMultiMaterials
 
         Dim pageAction As String = ""
 
-        pageAction = requestFormID & ".aspx?selMaterial=1&ModeEdit=1&Action=" & 2 & pms_url
+        pageAction = requestFormID & ".aspx?selMaterial=1&ModeEdit=1&Action=" & ActionForm.LoadNewDocument & pms_url
 
         Dim html As New Text.StringBuilder()
         Dim ClassName As String = ""
